@@ -56,10 +56,13 @@
         function Popup() { $('#divSamples').show(); }
         function SetBack(smc) { $('#divSamples tr[data-smc="' + smc + '"]').addClass('chosen'); }
         function DeleteSample(btn) {
-            var tr = $(btn).closest('tr');
-            var data = [{ BillSlno: tr.attr('data-bmc'), BillCnt: tr.attr('data-cnt'), MainPdCode: tr.attr('data-pd'), SubPdCode: tr.attr('data-sub'),
-                SampleNo: tr.attr('data-smc'), Sampledate: tr.attr('data-date'), SampleName: tr.attr('data-sname'), Remarks: tr.find('select option:selected').text(),
-                PatientName: $('#hidPatName').val(), PatientID: $('#hidPatno').val() }];
+            var chosen = $(btn).closest('tr'), remarks = chosen.find('select option:selected').text();
+            var data = $('#divSamples tr[data-smc="' + chosen.attr('data-smc') + '"]').map(function () {
+                var tr = $(this);
+                return { BillSlno: tr.attr('data-bmc'), BillCnt: tr.attr('data-cnt'), MainPdCode: tr.attr('data-pd'), SubPdCode: tr.attr('data-sub'),
+                    SampleNo: tr.attr('data-smc'), Sampledate: tr.attr('data-date'), SampleName: tr.attr('data-sname'), Remarks: remarks,
+                    PatientName: $('#hidPatName').val(), PatientID: $('#hidPatno').val() };
+            }).get();
             PageMethods.DeleteEntry(data, function (r) {
                 ShowError(r == 'Success' ? 'Success' : 'Error', r);
                 if (r == 'Success') { $('#divSamples').hide(); $('#btnsearch').click(); }

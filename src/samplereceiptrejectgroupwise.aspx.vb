@@ -233,6 +233,7 @@ Partial Public Class LabResult_SampleReceiptReject
                 strOptions = strOptions + " and C.BMC_IPOP='O'"
             End If
 
+            If PgCode.Trim.Length > 0 Then Session("PgCode") = PgCode
             strOptions = strOptions & " AND A.PG_CODE IN (" & Session("PgCode").TrimEnd(",") & ")"
             If ddlClinic.SelectedIndex > 0 Then
                 If strOptions.Trim.Length > 0 Then strOptions = strOptions + " AND A.TSC_FRMHCODE='" + ddlClinic.SelectedValue + "'" Else strOptions = strOptions + " A.TSC_FRMHCODE='" + ddlClinic.SelectedValue + "' "
@@ -969,7 +970,7 @@ Partial Public Class LabResult_SampleReceiptReject
                             Dim pCase As String = ""
                             Dim serviceno As String = ""
                             Dim docnames As String = ""
-                            Dim dochtable As DataTable = New LabResultBLL().GetDocNameForBill(TestData.Rows(0)("BMC_SLNO"))
+                            Dim dochtable As DataTable = New LabResultBLL().GetDocNameForBill(TestData.Rows(j)("BMC_SLNO"))
                             If Not IsNothing(dochtable) AndAlso dochtable.Rows.Count > 0 Then
                                 docnames = dochtable.Rows(0)("DOC_NAME")
                                 serviceno = If(Not IsDBNull(dochtable.Rows(0)("PTC_SERVNO")), dochtable.Rows(0)("PTC_SERVNO"), "")
