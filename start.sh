@@ -41,7 +41,7 @@ echo $! > "$run/fastcgi.pid"
 setsid nginx -c "$run/nginx.conf" > /dev/null 2>&1 < /dev/null &
 url="http://127.0.0.1:$port/samplereceiptrejectgroupwise.aspx?Module=LR"
 for i in $(seq 120); do
-  curl -s -o /dev/null "http://127.0.0.1:$port/Login.aspx" && break
+  curl -sf -o /dev/null "http://127.0.0.1:$port/Login.aspx" && break
   sleep 1
 done
 echo "$url"
