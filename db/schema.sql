@@ -23,7 +23,7 @@ CREATE TABLE samplecoll (bmc_slno varchar(20) REFERENCES billmast, bmc_cnt int, 
   smc_informedto varchar(100), smc_actionreq varchar(200));
 CREATE TABLE sampledellog (bmc_slno varchar(20), bmc_cnt int, pd_code varchar(10), tsc_pdcodesub varchar(10), smc_slno varchar(20),
   smc_date timestamp, sample_name varchar(100), pt_no varchar(20), ptc_name varchar(100), user_code varchar(10), ho_code varchar(10),
-  os_user varchar(50), os_domain varchar(50), machine varchar(50), remarks varchar(200), app_name varchar(100), deleted_on timestamp);
+  user_name varchar(50), os_domain varchar(50), machine varchar(50), remarks varchar(200), app_name varchar(100), deleted_on timestamp);
 -- The label print queue that the label printer reads.
 CREATE TABLE barcodeprint (pt_no varchar(20), ptc_name varchar(100), age varchar(20), gender varchar(10), bill_type varchar(20),
   ptype varchar(2), smc_slno varchar(20), bm_no varchar(20), sample_char varchar(100), smc_date timestamp, doc_name varchar(100),

@@ -30,7 +30,7 @@
             return $('#tblSamples tbody tr').filter(function () { return $(this).find('.chkitem').prop('checked'); })
                 .map(function () { return { BmcSlno: $(this).attr('data-bmc'), Bmccnt: $(this).attr('data-cnt'), Pdcode: $(this).attr('data-pd') }; }).get();
         }
-        function AuthUser() { return AuthReq == 'Y' ? prompt('User name of the authorizing user') : ''; }
+        function AuthUser() { return AuthReq == 'Y' ? prompt('Your user name, to authorize') : ''; }
         function Done(r, ok) {
             if (r == 'S') { ShowError('Success', ok); $('#btnsearch').click(); }
             else if (r == 'E') ShowError('Error', 'Unable to save');

@@ -285,7 +285,7 @@ Partial Public Class LabResult_SampleReceiptReject
         Dim Username1 As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).[Select](Function(dict) dict("UserName")).Distinct().ToList()
 
         dtUser = New UserProfileBLL().RetrieveAsDt()
-        If Username1(0) <> "" Then
+        If Username1(0) <> "" AndAlso Username1(0).ToUpper = HttpContext.Current.Session("UserName").ToUpper Then
 
             If Not IsNothing(dtUser) Then
 
@@ -390,7 +390,7 @@ Partial Public Class LabResult_SampleReceiptReject
         Dim Username1 As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).[Select](Function(dict) dict("UserName")).Distinct().ToList()
 
         dtUser = New UserProfileBLL().RetrieveAsDt()
-        If Username1(0) <> "" Then
+        If Username1(0) <> "" AndAlso Username1(0).ToUpper = HttpContext.Current.Session("UserName").ToUpper Then
 
             If Not IsNothing(dtUser) Then
 
@@ -531,6 +531,9 @@ Partial Public Class LabResult_SampleReceiptReject
         Dim genfun As New GenFunction
         Dim SampleCollection As SampleCollectionDto
         Dim Biz As New SampleCollectionBLL
+        If New MenuBLL().GetUserMenuData(HttpContext.Current.Session("HoCode"), HttpContext.Current.Session("UserCode"), HttpContext.Current.Session("UserName"), "LR", "S", "").Select("[CMENU_UNIQUEID]='SAMPLEACCEPTFROM_SAMPCOLL'").Count = 0 Then
+            Return "You have no Right"
+        End If
         For Each pair As Dictionary(Of String, String) In Data
             SampleCollection = New SampleCollectionDto
             SampleCollection.BillSlno = pair("BillSlno").Trim().ToString()
@@ -540,7 +543,7 @@ Partial Public Class LabResult_SampleReceiptReject
             SampleCollection.MultiHospitalCode = HttpContext.Current.Session("HoCode").ToString().Trim()
             SampleCollection.BillCnt = pair("BillCnt").Trim().ToString()
             SampleCollection.SampleNo = pair("SampleNo").Trim().ToString()
-            SampleCollection.UserName = Environment.UserName
+            SampleCollection.UserName = HttpContext.Current.Session("UserName").ToString()
             SampleCollection.UserDomainName = Environment.UserDomainName
 
             SampleCollection.MachineName = genfun.GetClientIPAddress()
@@ -1067,7 +1070,7 @@ Partial Public Class LabResult_SampleReceiptReject
             Return FinResult
         Catch ex As Exception
             genfun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + Current.Request.RawUrl, ex, "", "")
-            Return FinResult = ""
+            Return ""
 
         End Try
 

@@ -15,13 +15,13 @@ Public Class AcceptRejectTests
     End Sub
 
     <Fact>
-    Public Sub UserWithoutTheRightIsRefusedUnlessAnAuthorizedUserIsNamed()
+    Public Sub UserWithoutTheRightIsRefusedEvenNamingAnAuthorizedUser()
         Reset()
         Dim clerk As Browser = Browser.SignIn("clerk")
         Assert.Equal("You have no Right", clerk.PageMethod("UpdateAccept", "{""Data"":[" & Lft.Replace("{0}", "") & "]}"))
+        Assert.Equal("You have no Right", clerk.PageMethod("UpdateAccept", "{""Data"":[" & Lft.Replace("{0}", "admin") & "]}"))
+        Assert.Equal("You have no Right", clerk.PageMethod("UpdateRject", "{""Data"":[" & Lft.Replace("{0}", "admin").Replace("}", ",""Reason"":""x"",""informedto"":"""",""actionrequired"":""""}") & "]}"))
         Assert.Equal(5, Query("SELECT * FROM samplecoll WHERE smc_status = 'P'").Rows.Count)
-        Assert.Equal("S", clerk.PageMethod("UpdateAccept", "{""Data"":[" & Lft.Replace("{0}", "admin") & "]}"))
-        Assert.Equal("U01", Query("SELECT DISTINCT smc_recuser FROM samplecoll WHERE smc_slno = 'S1001'").Rows(0)(0))
     End Sub
 
     <Fact>

@@ -28,6 +28,8 @@ Public Class PrintTests
         Assert.Contains("GroupBarcodePrint(", b.Html)
         Assert.Equal("S", b.PageMethod("BarCodePrintGroup", "{""SubData"":""'B0002','B0003'""}"))
         Assert.Equal({"S1003|BIO(F)|1|Dr. Sara Paul|SV2002|38Y|IP", "S1003|BIO(F)|1|Dr. Sara Paul|SV2002|38Y|IP", "S1004|HEM(E)|1|Dr. Ravi Kumar||3M 12D|OP"}, Labels())
+        Reset("UPDATE procgroup SET pgn_defabarcodeqty = NULL WHERE pg_code = 'HEM';")
+        Assert.Equal("", Browser.SignIn("admin").PageMethod("BarCodePrintGroup", "{""SubData"":""'B0003'""}"))
     End Sub
 
     <Fact>

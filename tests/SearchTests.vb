@@ -57,6 +57,8 @@ Public Class SearchTests
         Dim b As Browser = Browser.SignIn("admin")
         Dim entry As String = "{""BillSlno"":""B0001"",""BillCnt"":""1"",""MainPdCode"":""LFT"",""SubPdCode"":""{0}"",""SampleNo"":""S1001"",""Sampledate"":""15/12/2026 09:30:00 AM""," &
             """SampleName"":""Serum"",""Remarks"":""Haemolysed sample"",""PatientName"":""John Mathew"",""PatientID"":""PT000001""}"
+        Assert.Equal("You have no Right", Browser.SignIn("clerk").PageMethod("DeleteEntry", "{""Data"":[" & entry.Replace("{0}", "SGOT") & "]}"))
+        Assert.Equal(2, Query("SELECT * FROM samplecoll WHERE smc_slno = 'S1001'").Rows.Count)
         Assert.Equal("Success", b.PageMethod("DeleteEntry", "{""Data"":[" & entry.Replace("{0}", "SGOT") & "," & entry.Replace("{0}", "SGPT") & "]}"))
         Assert.Equal(0, Query("SELECT * FROM samplecoll WHERE smc_slno = 'S1001'").Rows.Count)
         Dim log As DataRow = Query("SELECT * FROM sampledellog WHERE tsc_pdcodesub = 'SGPT'").Rows(0)

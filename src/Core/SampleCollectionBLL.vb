@@ -25,10 +25,10 @@ Namespace Cylaza.Mediware.CAS.Core
         Public Function DeleteSampleNumber(ByVal list As List(Of SampleCollectionDto)) As Boolean
             Return Db.ExecuteAll("DELETE FROM samplecoll WHERE bmc_slno = @b AND bmc_cnt = @c AND pd_code = @pd AND tsc_pdcodesub = @sub AND smc_slno = @s;" &
                                  " INSERT INTO sampledellog (bmc_slno, bmc_cnt, pd_code, tsc_pdcodesub, smc_slno, smc_date, sample_name, pt_no, ptc_name," &
-                                 " user_code, ho_code, os_user, os_domain, machine, remarks, app_name, deleted_on)" &
-                                 " VALUES (@b, @c, @pd, @sub, @s, @sdate, @sname, @ptno, @ptname, @user, @ho, @osuser, @domain, @machine, @remarks, @app, now())",
+                                 " user_code, ho_code, user_name, os_domain, machine, remarks, app_name, deleted_on)" &
+                                 " VALUES (@b, @c, @pd, @sub, @s, @sdate, @sname, @ptno, @ptname, @user, @ho, @username, @domain, @machine, @remarks, @app, now())",
                                  list.Select(Function(d) Keys(d).Concat({"sdate", d.Sampledate, "sname", d.SampleName, "ptno", d.PatientID, "ptname", d.PatientName,
-                                     "user", d.UserCode, "ho", d.MultiHospitalCode, "osuser", d.UserName, "domain", d.UserDomainName, "machine", d.MachineName,
+                                     "user", d.UserCode, "ho", d.MultiHospitalCode, "username", d.UserName, "domain", d.UserDomainName, "machine", d.MachineName,
                                      "remarks", d.Remarks, "app", d.AppName}).ToArray()))
         End Function
 
