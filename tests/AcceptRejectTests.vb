@@ -1,4 +1,4 @@
-' Issue "Accept and reject samples".
+' Accepting and rejecting samples.
 Public Class AcceptRejectTests
     Private Const Lft As String = "{""BmcSlno"":""B0001"",""Bmccnt"":""1"",""Pdcode"":""LFT"",""UserName"":""{0}""}"
 

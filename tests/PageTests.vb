@@ -1,4 +1,4 @@
-' Issue "Build, host, database, sign-in stand-in and start": the page opens.
+' The page opens for a signed-in user.
 Public Class PageTests
     <Fact>
     Public Sub SignedInUserSeesTodaysPendingSamplesAndTheButtonsOfHisRights()

@@ -1,4 +1,4 @@
-' Issue "Barcode label print and plain-text (DOS mode) print".
+' Barcode label print and plain-text (DOS mode) print.
 Public Class PrintTests
     Private Const Bills As String = "'B0001','B0002'"
 

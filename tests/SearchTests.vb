@@ -1,4 +1,4 @@
-' Issue "Search the pending list, change procedure groups, view a bill's samples, delete a sample number".
+' Searching the pending list, changing procedure groups, viewing a bill's samples and deleting a sample number.
 Public Class SearchTests
     Private Shared Function Search(ByVal b As Browser, ByVal kind As String, ByVal value As String, Optional ByVal pending As String = "RdpendingAll", Optional ByVal clinic As String = "--All--") As String()
         b.PostBack("btnsearch", New Dictionary(Of String, String) From {{"SearchBy", kind}, {"txtsearchval", value}, {"Pending", pending}, {"ddlClinic", clinic}})
