@@ -167,10 +167,8 @@ Partial Public Class LabResult_SampleReceiptReject
             _genFun.RunScript(Me, "$('#divNurseStationSel').hide();", True)
         End If
         If CalFrm = "N" Then
-            Dim strcodeSet As Char() = New [Char](0) {}
-            strcodeSet(0) = Convert.ToChar(",")
-            strChk = strChk.TrimEnd(strcodeSet)
-            Session("PgCode") = "'" & strChk.Trim().Replace(",", "','").TrimEnd(strcodeSet) & "'"
+            strChk = strChk.TrimEnd(","c)
+            Session("PgCode") = "'" & strChk.Trim().Replace(",", "','").TrimEnd(","c) & "'"
         End If
     End Sub
     Private Sub FillRepeater(Optional ByVal SearchValue As String = "", Optional PatType As String = "", Optional PgCode As String = "")
@@ -282,7 +280,7 @@ Partial Public Class LabResult_SampleReceiptReject
         Dim bllObj As New LabResultBLL
         Dim dtUser As New DataTable
 
-        Dim Username1 As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).[Select](Function(dict) dict("UserName")).Distinct().ToList()
+        Dim Username1 As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).Select(Function(dict) dict("UserName")).Distinct().ToList()
 
         dtUser = New UserProfileBLL().RetrieveAsDt()
         If Username1(0) <> "" AndAlso Username1(0).ToUpper = HttpContext.Current.Session("UserName").ToUpper Then
@@ -387,7 +385,7 @@ Partial Public Class LabResult_SampleReceiptReject
         Dim bllObj As New LabResultBLL
         Dim dtUser As New DataTable
 
-        Dim Username1 As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).[Select](Function(dict) dict("UserName")).Distinct().ToList()
+        Dim Username1 As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).Select(Function(dict) dict("UserName")).Distinct().ToList()
 
         dtUser = New UserProfileBLL().RetrieveAsDt()
         If Username1(0) <> "" AndAlso Username1(0).ToUpper = HttpContext.Current.Session("UserName").ToUpper Then
@@ -965,7 +963,7 @@ Partial Public Class LabResult_SampleReceiptReject
 
                 subSampledatas = New List(Of SampleCollectionPrintDto)
                 For j As Integer = 0 To TestData.Rows.Count - 1
-                    For k As Object = 0 To TestData.Rows(j)("PGN_DEFABARCODEQTY") - 1
+                    For k As Integer = 0 To TestData.Rows(j)("PGN_DEFABARCODEQTY") - 1
                         If Not IsDBNull(TestData.Rows(j)("SMC_SLNO")) Then
                             Dim gendr As String = ""
                             Dim agev As String = ""
