@@ -271,29 +271,29 @@ Partial Public Class LabResult_SampleReceiptReject
     End Sub
     <WebMethod()> _
     Public Shared Function UpdateAccept(ByVal Data As List(Of Dictionary(Of String, String))) As String
-        Dim SampleNo As String = ""
+        Dim ResultCode As String = ""
         Dim userCode As String = ""
         Dim userName As String = ""
         Dim FinalVal As String = ""
-        Dim BillCol As Object
+        Dim Saved As Object
         Dim SampleList As New List(Of SampleCollectionDto)
         Dim bllObj As New LabResultBLL
         Dim dtUser As New DataTable
 
-        Dim Username1 As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).Select(Function(dict) dict("UserName")).Distinct().ToList()
+        Dim GivenUserNames As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).Select(Function(dict) dict("UserName")).Distinct().ToList()
 
         dtUser = New UserProfileBLL().RetrieveAsDt()
-        If Username1(0) <> "" AndAlso Username1(0).ToUpper = HttpContext.Current.Session("UserName").ToUpper Then
+        If GivenUserNames(0) <> "" AndAlso GivenUserNames(0).ToUpper = HttpContext.Current.Session("UserName").ToUpper Then
 
             If Not IsNothing(dtUser) Then
 
-                Dim datRows As DataRow() = dtUser.Select("[UserName]='" & Username1(0).ToUpper & "'")
+                Dim datRows As DataRow() = dtUser.Select("[UserName]='" & GivenUserNames(0).ToUpper & "'")
                 If datRows.Count > 0 Then
                     userCode = datRows(0)("UserCode")
                 End If
             End If
 
-            userName = Username1(0).ToString()
+            userName = GivenUserNames(0).ToString()
 
         Else
 
@@ -359,46 +359,46 @@ Partial Public Class LabResult_SampleReceiptReject
             End If
         End If
 
-        BillCol = New SampleCollectionBLL().AcceptSample(SampleList)
+        Saved = New SampleCollectionBLL().AcceptSample(SampleList)
 
-        If TypeOf BillCol Is Boolean Then
-            If (BillCol) Then
-                SampleNo = "S"
+        If TypeOf Saved Is Boolean Then
+            If (Saved) Then
+                ResultCode = "S"
             Else
-                SampleNo = "E"
+                ResultCode = "E"
             End If
 
         End If
 
-        FinalVal = SampleNo
+        FinalVal = ResultCode
         Return FinalVal
     End Function
 
     <WebMethod()> _
     Public Shared Function UpdateRject(ByVal Data As List(Of Dictionary(Of String, String))) As String
-        Dim SampleNo As String = ""
+        Dim ResultCode As String = ""
         Dim userCode As String = ""
         Dim userName As String = ""
         Dim FinalVal As String = ""
-        Dim BillCol As Object
+        Dim Saved As Object
         Dim SampleList As New List(Of SampleCollectionDto)
         Dim bllObj As New LabResultBLL
         Dim dtUser As New DataTable
 
-        Dim Username1 As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).Select(Function(dict) dict("UserName")).Distinct().ToList()
+        Dim GivenUserNames As List(Of String) = Data.Where(Function(dict) dict.ContainsKey("UserName")).Select(Function(dict) dict("UserName")).Distinct().ToList()
 
         dtUser = New UserProfileBLL().RetrieveAsDt()
-        If Username1(0) <> "" AndAlso Username1(0).ToUpper = HttpContext.Current.Session("UserName").ToUpper Then
+        If GivenUserNames(0) <> "" AndAlso GivenUserNames(0).ToUpper = HttpContext.Current.Session("UserName").ToUpper Then
 
             If Not IsNothing(dtUser) Then
 
-                Dim datRows As DataRow() = dtUser.Select("[UserName]='" & Username1(0).ToUpper & "'")
+                Dim datRows As DataRow() = dtUser.Select("[UserName]='" & GivenUserNames(0).ToUpper & "'")
                 If datRows.Count > 0 Then
                     userCode = datRows(0)("UserCode")
                 End If
             End If
 
-            userName = Username1(0).ToString()
+            userName = GivenUserNames(0).ToString()
 
         Else
 
@@ -457,18 +457,18 @@ Partial Public Class LabResult_SampleReceiptReject
             End If
         End If
 
-        BillCol = New SampleCollectionBLL().RejectSample(SampleList)
+        Saved = New SampleCollectionBLL().RejectSample(SampleList)
 
-        If TypeOf BillCol Is Boolean Then
-            If (BillCol) Then
-                SampleNo = "S"
+        If TypeOf Saved Is Boolean Then
+            If (Saved) Then
+                ResultCode = "S"
             Else
-                SampleNo = "E"
+                ResultCode = "E"
             End If
 
         End If
 
-        FinalVal = SampleNo
+        FinalVal = ResultCode
         Return FinalVal
     End Function
     Protected Sub btSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btSave.ServerClick
@@ -690,19 +690,19 @@ Partial Public Class LabResult_SampleReceiptReject
         With Labpmtrs
             BarCodePopup = .GroupwiseView
         End With
-        Dim test As Integer = 0
-        test = ConfigurationManager.AppSettings("LabResultBarcodeBasedonSample")
-        If IsNothing(test) Then
-            test = 0
+        Dim barcodeBasedOnSample As Integer = 0
+        barcodeBasedOnSample = ConfigurationManager.AppSettings("LabResultBarcodeBasedonSample")
+        If IsNothing(barcodeBasedOnSample) Then
+            barcodeBasedOnSample = 0
         End If
         subSampledatas = New List(Of SampleCollectionPrintDto)
-        If test = 0 Then
-            Dim samplecodes As List(Of String) = (From dict In SubData
+        If barcodeBasedOnSample = 0 Then
+            Dim billSlnos As List(Of String) = (From dict In SubData
                                                   Where dict.ContainsKey("BmcSl")
                                                   Select dict("BmcSl")).Distinct().ToList()
             Dim getdtls1 As DataTable
             getdtls1 = New DataTable
-            getdtls1 = New SampleCollectionBLL().GetBillDetailsByBillNos("", samplecodes(0).ToString(), HttpContext.Current.Session("HoCode").ToString().Trim(), "", "N")
+            getdtls1 = New SampleCollectionBLL().GetBillDetailsByBillNos("", billSlnos(0), HttpContext.Current.Session("HoCode").ToString().Trim(), "", "N")
             If getdtls1.Rows.Count > 0 Then
                 Dim dvBill As DataView = New DataView(getdtls1)
                 For Each pair As Dictionary(Of String, String) In SubData
@@ -810,13 +810,13 @@ Partial Public Class LabResult_SampleReceiptReject
                 FinResult = ""
             End If
         Else
-            Dim samplecodes As List(Of String) = (From dict In SubData
+            Dim billSlnos As List(Of String) = (From dict In SubData
                                                   Where dict.ContainsKey("BmcSl")
                                                   Select dict("BmcSl")).Distinct().ToList()
 
             Dim dtBilldetails As DataTable
             dtBilldetails = New DataTable
-            dtBilldetails = New SampleCollectionBLL().GetBillDetailsByBillNos("", samplecodes(0).ToString(), HttpContext.Current.Session("HoCode").ToString().Trim(), "", "N")
+            dtBilldetails = New SampleCollectionBLL().GetBillDetailsByBillNos("", billSlnos(0), HttpContext.Current.Session("HoCode").ToString().Trim(), "", "N")
             If dtBilldetails.Rows.Count > 0 Then
                 Dim dvRow As DataView
                 dvRow = New DataView(dtBilldetails)
@@ -1078,18 +1078,18 @@ Partial Public Class LabResult_SampleReceiptReject
         Dim i As Integer
 
         Dim TempList As New List(Of String)
-        Dim SampleList As New List(Of String)
+        Dim BillSlnoList As New List(Of String)
 
-        Dim AccSampleNo As String = ""
+        Dim BillSlno As String = ""
         For i = 0 To Me.RptSampleData.Items.Count - 1
 
             If CType(Me.RptSampleData.Items(i).FindControl("chkItems"), HtmlInputCheckBox).Checked = True Then
                 TempList.Add(CType(Me.RptSampleData.Items(i).FindControl("hidbmc_slno"), HtmlInputHidden).Value)
             End If
         Next
-        SampleList = TempList.Distinct().ToList()
-        For Each AccSampleNo In SampleList
-            str = str + "'" + AccSampleNo + "',"
+        BillSlnoList = TempList.Distinct().ToList()
+        For Each BillSlno In BillSlnoList
+            str = str + "'" + BillSlno + "',"
 
         Next
 
