@@ -115,12 +115,7 @@ Partial Public Class LabResult_SampleReceiptReject
         Dim strClass As String = ""
         Dim strChecked As String = ""
         Dim strDiv As String = ""
-        strClass = ""
-        strChecked = ""
-        strDiv = ""
-        strClass = ""
         Dim dt As New DataTable
-        dt.Clear()
         Dim i As Integer = 0
         Dim strChk As String = ""
         Dim LabResultBLL As New LabResultBLL()
@@ -341,12 +336,10 @@ Partial Public Class LabResult_SampleReceiptReject
                         DtoValue.BillCnt = objUpdate("Bmccnt").ToString
                         DtoValue.LastNo = ""
                         DtoValue.WorkListNo = ""
-                        DtoValue.LastNo = ""
                         DtoValue.MainPdCode = objUpdate("Pdcode").ToString()
                         DtoValue.SubPdCode = drw("tsc_pdcodesub")
                         DtoValue.SampleNo = drw("smc_slno")
                         DtoValue.WorkGroupCode = ""
-                        DtoValue.WorkListNo = ""
                         DtoValue.UserCode = userCode
                         DtoValue.UserName = userName
                         DtoValue.MultiHospitalCode = HttpContext.Current.Session("HoCode").ToString()
@@ -606,8 +599,6 @@ Partial Public Class LabResult_SampleReceiptReject
     Private Sub LoadRights()
         Dim MBLL As New MenuBLL
         Dim Dtrights As New DataTable
-        Dim strfinder As New StringBuilder()
-        Dim CList As String = ""
         Dtrights = MBLL.GetUserMenuData(Session("HoCode"), Session("UserCode"), Session("UserName"), "LR", "S", "")
         ViewState("Rights") = Dtrights
     End Sub
